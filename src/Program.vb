@@ -1,0 +1,5 @@
+Module Program
+    Sub Main()
+        Application.Run(New Loading2())
+    End Sub
+End Module
