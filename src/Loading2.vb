@@ -259,6 +259,7 @@ Public Class Loading2
         Dim _done = False
         Try
             Process.Start(_executePath)
+            _done = True
             Application.Exit()
         Catch ex As Exception
             lblDownloadFileStatus.Text = "Đang tải: " & _defaultAppMain
