@@ -55,8 +55,13 @@ Public Class LauncherTests
         Return _launcher.WaitForExit(30000)
     End Function
 
+    ' The stand-in main program writes bin/started.txt, maybe just after the launcher exited
     Private Function MainStarted() As Boolean
-        Return File.Exists(Path.Combine(_app, "bin", "started.txt"))
+        For i As Integer = 1 To 20
+            If File.Exists(Path.Combine(_app, "bin", "started.txt")) Then Return True
+            Threading.Thread.Sleep(500)
+        Next
+        Return False
     End Function
 
     Private Function LogLines() As String()
