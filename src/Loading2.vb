@@ -56,7 +56,7 @@ Public Class Loading2
         Return reader.ReadToEnd()
     End Function
 
-    Private Sub DownloadFile(serverFilePath As String, saveAs As String, Optional counter As Integer = 0)
+    Private Function DownloadFile(serverFilePath As String, saveAs As String, Optional counter As Integer = 0) As Boolean
         Try
             Dim dirname As String = Path.GetDirectoryName(saveAs)
             If Not dirname = "" Then
@@ -68,10 +68,12 @@ Public Class Loading2
 
                 .DownloadFile(New Uri(urlFile), saveAs)
             End With
+            Return True
         Catch ex As Exception
             Logging.WriteLogs(False, "DownloadFile", serverFilePath & "->" & saveAs & ":" & ex.Message, Logging.CreateLogFile(Logging.LogType.ERROR), True)
+            Return False
         End Try
-    End Sub
+    End Function
 
 
 
@@ -232,6 +234,7 @@ Public Class Loading2
         bwUpdater.ReportProgress(1, "Tải update:")
         Dim fp As String = ""
         Dim tp As String = ""
+        Dim allDownloaded As Boolean = True
         For Each s In fUpdate
             bwUpdater.ReportProgress(1, "Đang tải: " & s)
             fp = s
@@ -240,10 +243,12 @@ Public Class Loading2
                 Logging.WriteLogs(False, "bwUpdater_DoWork", "Invalid update path: " & s, Logging.CreateLogFile(Logging.LogType.ERROR), False)
                 Continue For
             End If
-            DownloadFile(fp, tp)
+            If Not DownloadFile(fp, tp) Then allDownloaded = False
         Next
-        bwUpdater.ReportProgress(100, "Cập nhật thành công")
-        MarkVersion(srvV.ToString())
+        If allDownloaded Then
+            bwUpdater.ReportProgress(100, "Cập nhật thành công")
+            MarkVersion(srvV.ToString())
+        End If
     End Sub
 
     Private Sub bwUpdater_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles bwUpdater.ProgressChanged

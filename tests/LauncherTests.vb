@@ -114,7 +114,7 @@ Public Class LauncherTests
         Install(Serve("3", files:={"listAll.cfg", list, "listUpdate.cfg", "bin/GarlaRen.exe", "readme.txt", "v3", "outside.txt", "x"}), Nothing, mainInstalled:=False)
         Assert.True(RunLauncher())
         Assert.Equal("v3", AppFile("readme.txt"))
-        Assert.Equal("3", AppFile("version.txt"))
+        Assert.Null(AppFile("version.txt")) ' missing.txt failed: the version stays unmarked, so the next start tries again
         Assert.False(File.Exists(Path.Combine(_root, "outside.txt")))
         Assert.True(MainStarted())
         Dim lines As String() = LogLines()
