@@ -108,9 +108,9 @@ Public Class Loading2
         Dim section As String = "update"
         _baseURL = Myini.GetKeyValue(section, "updateURL")
         tempData = Myini.GetKeyValue(section, "U1")
-        _username = Decrypt(tempData)
+        If Not String.IsNullOrEmpty(tempData) Then _username = Decrypt(tempData)
         tempData = Myini.GetKeyValue(section, "P1")
-        _password = Decrypt(tempData)
+        If Not String.IsNullOrEmpty(tempData) Then _password = Decrypt(tempData)
         _defaultAppMain = Myini.GetKeyValue("protocol", "appName")
 
 
