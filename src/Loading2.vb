@@ -232,18 +232,16 @@ Public Class Loading2
             Return
         End If
         bwUpdater.ReportProgress(1, "Tải update:")
-        Dim fp As String = ""
         Dim tp As String = ""
         Dim allDownloaded As Boolean = True
         For Each s In fUpdate
             bwUpdater.ReportProgress(1, "Đang tải: " & s)
-            fp = s
             tp = ResolveUpdatePath(s)
             If tp Is Nothing Then
                 Logging.WriteLogs(False, "bwUpdater_DoWork", "Invalid update path: " & s, Logging.CreateLogFile(Logging.LogType.ERROR), False)
                 Continue For
             End If
-            If Not DownloadFile(fp, tp) Then allDownloaded = False
+            If Not DownloadFile(s, tp) Then allDownloaded = False
         Next
         If allDownloaded Then
             bwUpdater.ReportProgress(100, "Cập nhật thành công")
@@ -255,7 +253,6 @@ Public Class Loading2
         Try
             lblDownloadFileStatus.Text = e.UserState.ToString()
         Catch ex As Exception
-            Dim tv As String = ex.Message
         End Try
     End Sub
 
