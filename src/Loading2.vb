@@ -22,7 +22,7 @@ Public Class Loading2
     Private _baseLocalPath As String
     Private _defaultAppMain As String = "GarlaRen.exe"
     Private _filename As String = ""
-    Private Shared _bytes() As Byte = Encoding.ASCII.GetBytes("CHANGEME")
+    Private Shared _key() As Byte = Encoding.ASCII.GetBytes("CHANGEME")
 
 #End Region
 
@@ -49,9 +49,9 @@ Public Class Loading2
     '----------------------------------------------------------------------------------------------------
     Public Function Decrypt(ByVal encryptedString As String) As String
         If String.IsNullOrEmpty(encryptedString) Then Throw New ArgumentNullException("Null Input String")
-        Dim rm As DESCryptoServiceProvider = New DESCryptoServiceProvider()
+        Dim des As DESCryptoServiceProvider = New DESCryptoServiceProvider()
         Dim memStream As MemoryStream = New MemoryStream(Convert.FromBase64String(encryptedString))
-        Dim deCryptoStream As CryptoStream = New CryptoStream(memStream, rm.CreateDecryptor(_bytes, _bytes), CryptoStreamMode.Read)
+        Dim deCryptoStream As CryptoStream = New CryptoStream(memStream, des.CreateDecryptor(_key, _key), CryptoStreamMode.Read)
         Dim reader As StreamReader = New StreamReader(deCryptoStream)
         Return reader.ReadToEnd()
     End Function
